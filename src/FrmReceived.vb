@@ -1,0 +1,2 @@
+Public Class FrmReceived
+End Class
