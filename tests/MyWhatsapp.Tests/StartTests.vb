@@ -12,10 +12,7 @@ Public Class StartTests
     <Fact>
     Sub ClosingBrowserHidesItAndStatusLabelShowsIt()
         TheProgram.Start()
-        OnUi(Function()
-                 Forms.FrmBrowser.Close()
-                 Return True
-             End Function)
+        OnBrowser(Sub(b) b.Close())
         Assert.False(OnUi(Function() Forms.FrmBrowser.Visible Or Forms.FrmBrowser.IsDisposed))
         OnUi(Function() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
                  Invoke(Forms.frmMain.LabelLoginStatus, {EventArgs.Empty}))

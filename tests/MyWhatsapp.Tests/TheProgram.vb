@@ -38,6 +38,14 @@ Module TheProgram
         Return CType(MainForm.Invoke(work), T)
     End Function
 
+    ' Runs work with the program's browser window, on its thread.
+    Sub OnBrowser(work As Action(Of Global.MyWhatsapp.FrmBrowser))
+        OnUi(Function()
+                 work(Forms.FrmBrowser)
+                 Return True
+             End Function)
+    End Sub
+
     Function WaitFor(condition As Func(Of Boolean)) As Boolean
         Dim Deadline = Now.AddSeconds(30)
         Do
