@@ -21,7 +21,8 @@ window.WAPI = (function (Store) {
         },
         getAllContacts: function (callback) {
             return done(callback, Store.contacts.map(function (c) {
-                return { id: wid(c.id), formattedName: c.name, isMe: c.id === Store.me, isUser: wid(c.id).server === 'c.us' };
+                var id = wid(c.id);
+                return { id: id, formattedName: c.name, isMe: c.id === Store.me, isUser: id.server === 'c.us' };
             }));
         },
         checkNumberStatus: function (id, callback) {
@@ -36,7 +37,6 @@ window.WAPI = (function (Store) {
         },
         sendSeen: function (id) {
             Store.seen(id);
-            return true;
         },
         sendMessageToID: function (id, message) {
             return Store.send(id, text(message));

@@ -1,4 +1,5 @@
-' Stand-in for CefSharp's Cef, CefSettings and JavascriptResponse: no Chromium, it keeps the settings it is given.
+' Stand-in for CefSharp's Cef, CefSettings, JavascriptResponse and JavascriptObjectRepository: no Chromium, it keeps
+' the settings and the objects to bind that it is given.
 Namespace CefSharp
     Public NotInheritable Class Cef
         Public Shared Property Settings As WinForms.CefSettings
