@@ -33,6 +33,8 @@ Public Class FrmBrowser
                 If MsgBox("Application need Visual C++ Redistributable for Visual Studio 2015 to work proprely, do you want download it?", vbYesNo) = vbYes Then
                     Process.Start("https://www.microsoft.com/en-in/download/details.aspx?id=48145")
                 End If
+            Else
+                MsgBox(ex.Message)
             End If
 
         End Try
@@ -42,14 +44,14 @@ Public Class FrmBrowser
         If Profile <> "" Then
             Try
                 CefBrowserSettings = New CefSharp.WinForms.CefSettings With {
-                    .RemoteDebuggingPort = 8080,
+                    .RemoteDebuggingPort = 0, ' no DevTools port that another local process could take over
                     .UserDataPath = Profile,
                     .CachePath = Profile
                 }
                 CefBrowserSettings.CefCommandLineArgs.Add("user-data-dir", Profile)
-                Cef.Initialize(CefBrowserSettings)
+                If Not Cef.Initialize(CefBrowserSettings) Then Throw New Exception("The browser could not start with the profile " & Profile)
             Catch ex As Exception
-
+                Throw
             End Try
         End If
     End Sub
@@ -226,7 +228,7 @@ Public Class FrmBrowser
             For Each itm In DestinationTask.Result.Result
 
                 Application.DoEvents()
-                If IsNothing(itm.lastReceivedKey) Then Exit Sub
+                If IsNothing(itm.lastReceivedKey) Then Continue For
                 If IsReceivedKeyExsist(itm.lastReceivedKey._serialized) = False Then
                     AddMessageKey(itm.lastReceivedKey._serialized)
                     Try
@@ -258,6 +260,8 @@ Public Class FrmBrowser
 
                                 If Not IsNothing(MessageDestinationTask.Result.Result.body) Then
                                     MessageString = MessageDestinationTask.Result.Result.body.ToString
+                                Else
+                                    MessageString = ""
                                 End If
                                 FromNumber = MessageDestinationTask.Result.Result.sender.id._serialized.ToString
 
@@ -448,7 +452,7 @@ Public Class FrmBrowser
     End Sub
     Function IsAutoReplied(Account As String) As Boolean
         If File.Exists(ClsSpecialDirectories.Getdata() & "autoreplyusers.key") Then
-            Return File.ReadAllText(ClsSpecialDirectories.Getdata() & "autoreplyusers.key").Contains(Account)
+            Return File.ReadAllLines(ClsSpecialDirectories.Getdata() & "autoreplyusers.key").Contains(Account)
         Else
             Return False
         End If

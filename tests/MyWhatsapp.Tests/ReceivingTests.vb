@@ -63,13 +63,21 @@ Public Class ReceivingTests
             Dim All As New List(Of String)
             For Each Item In {("refund please", New String() {}), ("Price", New String() {}), (" price ", {"Price list", "image:photo.png"}),
                               ("opening HOURS", {"Open 9 to 5"}), ("ORDER 42", {"Order taken"}), ("many THANKS", {"Welcome", "sticker:"}),
-                              ("Is DELIVERY free?", {"In two days"}), ("nothing to match", New String() {})}
+                              ("nothing to match", New String() {})}
                 Dim Before = Sent(Carol).Length
                 Receive(Carol, Item.Item1)
                 Assert.True(WaitFor(Function() Sent(Carol).Length >= Before + Item.Item2.Length))
                 Assert.Equal(Item.Item2, Sent(Carol).Skip(Before))
                 All.AddRange(Item.Item2)
             Next
+            Assert.Equal(All, Sent(Carol).Skip(Start))
+
+            ' A message without text matches no rule, though another contact's text came in the same pass.
+            Dim BobBefore = Sent(Bob).Length
+            Page("Store.receive(" & JsonConvert.ToString(Bob) & ", 'Is DELIVERY free?'); Store.receive(" & JsonConvert.ToString(Carol) & ", null)")
+            Assert.True(WaitFor(Function() Sent(Bob).Length > BobBefore))
+            Thread.Sleep(2500)
+            Assert.Equal({"In two days"}, Sent(Bob).Skip(BobBefore))
             Assert.Equal(All, Sent(Carol).Skip(Start))
         Finally
             File.Delete(DataFile("rules.json"))

@@ -2,6 +2,7 @@ Public Class StartTests
     <Fact>
     Sub BrowserLoadsWhatsAppAndStatusFollowsLogin()
         TheProgram.StartLoggedIn()
+        Assert.Equal(0, Global.CefSharp.Cef.Settings.RemoteDebuggingPort)
         Assert.True(WaitFor(Function() Forms.frmMain.LabelLoginStatus.Text = "Ready"))
         Page("window.account = Store.me; Store.me = null")
         Assert.True(WaitFor(Function() Forms.frmMain.LabelLoginStatus.Text = "Not Ready"))
