@@ -24,16 +24,16 @@ Partial Class FrmBrowser
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FrmBrowser))
-        Me.TimerEvent = New System.Windows.Forms.Timer(Me.components)
+        Me.TimerLoginStatus = New System.Windows.Forms.Timer(Me.components)
         Me.TimerInitiateWAPI = New System.Windows.Forms.Timer(Me.components)
         Me.TimerIsWhatsAppLoggedIn = New System.Windows.Forms.Timer(Me.components)
         Me.TimerReceive = New System.Windows.Forms.Timer(Me.components)
         Me.SuspendLayout()
         '
-        'TimerEvent
+        'TimerLoginStatus
         '
-        Me.TimerEvent.Enabled = True
-        Me.TimerEvent.Interval = 1000
+        Me.TimerLoginStatus.Enabled = True
+        Me.TimerLoginStatus.Interval = 1000
         '
         'TimerInitiateWAPI
         '
@@ -61,7 +61,7 @@ Partial Class FrmBrowser
 
     End Sub
 
-    Friend WithEvents TimerEvent As Timer
+    Friend WithEvents TimerLoginStatus As Timer
     Friend WithEvents TimerInitiateWAPI As Timer
     Friend WithEvents TimerIsWhatsAppLoggedIn As Timer
     Friend WithEvents TimerReceive As Timer

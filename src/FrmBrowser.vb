@@ -67,7 +67,7 @@ Public Class FrmBrowser
         Hide()
     End Sub
 
-    Private Sub TimerEvent_TickAsync(sender As Object, e As EventArgs) Handles TimerEvent.Tick
+    Private Sub TimerLoginStatus_Tick(sender As Object, e As EventArgs) Handles TimerLoginStatus.Tick
         If IsWAPILoggedIn = True Then
             frmMain.LabelLoginStatus.BackColor = Color.FromArgb(32, 64, 81)
             frmMain.LabelLoginStatus.Text = "Ready"
@@ -476,7 +476,7 @@ Public Class FrmBrowser
         Shared IsWAPIConnected As Boolean
     End Structure
 
-    Private Async Sub Timer1_TickAsync(sender As Object, e As EventArgs) Handles TimerIsWhatsAppLoggedIn.Tick
+    Private Async Sub TimerIsWhatsAppLoggedIn_TickAsync(sender As Object, e As EventArgs) Handles TimerIsWhatsAppLoggedIn.Tick
         Dim DestinationTask As CefSharp.JavascriptResponse
         Dim DestinationError As Exception
 
