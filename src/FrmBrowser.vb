@@ -223,47 +223,47 @@ Public Class FrmBrowser
         Dim MessageString As String = ""
 
         Try
-            Dim DestinationTask = CefBrowser.EvaluateScriptAsync("WAPI.getAllChatsWithNewMsg()")
-            DestinationTask.Wait()
-            For Each itm In DestinationTask.Result.Result
+            Dim ChatsTask = CefBrowser.EvaluateScriptAsync("WAPI.getAllChatsWithNewMsg()")
+            ChatsTask.Wait()
+            For Each itm In ChatsTask.Result.Result
 
                 Application.DoEvents()
                 If IsNothing(itm.lastReceivedKey) Then Continue For
                 If IsReceivedKeyExsist(itm.lastReceivedKey._serialized) = False Then
                     AddMessageKey(itm.lastReceivedKey._serialized)
                     Try
-                        Dim MessageDestinationTask = CefBrowser.EvaluateScriptAsync("WAPI.getMessageById(" & JsString(CStr(itm.lastReceivedKey._serialized)) & ")")
-                        MessageDestinationTask.Wait()
-                        If MessageDestinationTask.Result.Result.chat.contact.id.server = "c.us" Then
-                            If MessageDestinationTask.Result.Result.self = "in" Then
-                                allReceivedMessage = allReceivedMessage & JsonConvert.SerializeObject(MessageDestinationTask.Result.Result) & vbCrLf & vbCrLf
+                        Dim MessageTask = CefBrowser.EvaluateScriptAsync("WAPI.getMessageById(" & JsString(CStr(itm.lastReceivedKey._serialized)) & ")")
+                        MessageTask.Wait()
+                        If MessageTask.Result.Result.chat.contact.id.server = "c.us" Then
+                            If MessageTask.Result.Result.self = "in" Then
+                                allReceivedMessage = allReceivedMessage & JsonConvert.SerializeObject(MessageTask.Result.Result) & vbCrLf & vbCrLf
 
                                 Dim NewListMainItem As New ListViewItem
                                 Dim NewListviewFormReceivedItem As New ListViewItem
-                                NewListMainItem.Tag = MessageDestinationTask.Result.Result.sender.id._serialized.ToString
+                                NewListMainItem.Tag = MessageTask.Result.Result.sender.id._serialized.ToString
                                 NewListMainItem.Text = Now()
-                                NewListMainItem.SubItems.Add(MessageDestinationTask.Result.Result.sender.id.user.ToString)
-                                If Not IsNothing(MessageDestinationTask.Result.Result.body) Then
-                                    NewListMainItem.SubItems.Add(MessageDestinationTask.Result.Result.body.ToString)
-                                    NewListviewFormReceivedItem.SubItems.Add(MessageDestinationTask.Result.Result.body.ToString)
+                                NewListMainItem.SubItems.Add(MessageTask.Result.Result.sender.id.user.ToString)
+                                If Not IsNothing(MessageTask.Result.Result.body) Then
+                                    NewListMainItem.SubItems.Add(MessageTask.Result.Result.body.ToString)
+                                    NewListviewFormReceivedItem.SubItems.Add(MessageTask.Result.Result.body.ToString)
 
                                 End If
 
-                                NewListviewFormReceivedItem.Tag = MessageDestinationTask.Result.Result.sender.id._serialized.ToString
+                                NewListviewFormReceivedItem.Tag = MessageTask.Result.Result.sender.id._serialized.ToString
                                 NewListviewFormReceivedItem.Text = Now()
-                                NewListviewFormReceivedItem.SubItems.Add(MessageDestinationTask.Result.Result.sender.id.user.ToString)
+                                NewListviewFormReceivedItem.SubItems.Add(MessageTask.Result.Result.sender.id.user.ToString)
                                 NewListviewFormReceivedItem.SubItems.Add("In")
 
                                 frmMain.ListReceivedMessages.Items.Add(NewListMainItem)
                                 FrmReceived.ListView1.Items.Add(NewListviewFormReceivedItem)
 
 
-                                If Not IsNothing(MessageDestinationTask.Result.Result.body) Then
-                                    MessageString = MessageDestinationTask.Result.Result.body.ToString
+                                If Not IsNothing(MessageTask.Result.Result.body) Then
+                                    MessageString = MessageTask.Result.Result.body.ToString
                                 Else
                                     MessageString = ""
                                 End If
-                                FromNumber = MessageDestinationTask.Result.Result.sender.id._serialized.ToString
+                                FromNumber = MessageTask.Result.Result.sender.id._serialized.ToString
 
                                 Dim AutoReply As ClsAutoReplyMessage
                                 If File.Exists(ClsSpecialDirectories.Getdata() & "autoreply.json") Then
@@ -477,28 +477,24 @@ Public Class FrmBrowser
     End Structure
 
     Private Async Sub TimerIsWhatsAppLoggedIn_TickAsync(sender As Object, e As EventArgs) Handles TimerIsWhatsAppLoggedIn.Tick
-        Dim DestinationTask As CefSharp.JavascriptResponse
-        Dim DestinationError As Exception
+        Dim LoginTagResponse As CefSharp.JavascriptResponse
 
         Try
-            DestinationTask = Await CefBrowser.EvaluateScriptAsync("document.getElementsByClassName('" & LoginTag & "').length")
-            If Val(DestinationTask.Result) > 0 Then
+            LoginTagResponse = Await CefBrowser.EvaluateScriptAsync("document.getElementsByClassName('" & LoginTag & "').length")
+            If Val(LoginTagResponse.Result) > 0 Then
                 IsWhatsAppLogginIn = True
             Else
 
                 IsWhatsAppLogginIn = False
             End If
         Catch ex As Exception
-            DestinationError = ex
             IsWhatsAppLogginIn = False
         End Try
-        Dim DestinationTaskIsLoggedIn As CefSharp.JavascriptResponse
-        Dim DestinationErrorIsLoggedIn As Exception
+        Dim IsLoggedInResponse As CefSharp.JavascriptResponse
         Try
-            DestinationTaskIsLoggedIn = Await CefBrowser.EvaluateScriptAsync("var a; WAPI.isLoggedIn(a)")
-            IsWAPILoggedIn = DestinationTaskIsLoggedIn.Result
+            IsLoggedInResponse = Await CefBrowser.EvaluateScriptAsync("var a; WAPI.isLoggedIn(a)")
+            IsWAPILoggedIn = IsLoggedInResponse.Result
         Catch ex As Exception
-            DestinationErrorIsLoggedIn = ex
 
         End Try
 
