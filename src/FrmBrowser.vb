@@ -13,7 +13,7 @@ Public Class FrmBrowser
     Public WithEvents CefBrowser As ChromiumWebBrowser
     Public CefBrowserSettings As New CefSharp.WinForms.CefSettings
     Public loginResult As String
-    Public IsWhatsAppLogginIn As Boolean
+    Public IsWhatsAppLoggedIn As Boolean
     Public IsWAPILoggedIn As Boolean
     Public ReceivingCounter As Integer
     Private Sub FrmBrowser_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -79,7 +79,7 @@ Public Class FrmBrowser
     End Sub
 
     Private Sub TimerInitiateWAPI_Tick(sender As Object, e As EventArgs) Handles TimerInitiateWAPI.Tick
-        If IsWhatsAppLogginIn Then
+        If IsWhatsAppLoggedIn Then
             TimerInitiateWAPI.Enabled = False
             For i As Integer = 1 To 300
                 Application.DoEvents()
@@ -229,7 +229,7 @@ Public Class FrmBrowser
 
                 Application.DoEvents()
                 If IsNothing(itm.lastReceivedKey) Then Continue For
-                If IsReceivedKeyExsist(itm.lastReceivedKey._serialized) = False Then
+                If IsReceivedKeyExist(itm.lastReceivedKey._serialized) = False Then
                     AddMessageKey(itm.lastReceivedKey._serialized)
                     Try
                         Dim MessageTask = CefBrowser.EvaluateScriptAsync("WAPI.getMessageById(" & JsString(CStr(itm.lastReceivedKey._serialized)) & ")")
@@ -457,7 +457,7 @@ Public Class FrmBrowser
             Return False
         End If
     End Function
-    Function IsReceivedKeyExsist(key As String) As Boolean
+    Function IsReceivedKeyExist(key As String) As Boolean
         If File.Exists(ClsSpecialDirectories.Getdata() & "messageskeys.key") Then
             Dim Str As String = File.ReadAllText(ClsSpecialDirectories.Getdata() & "messageskeys.key")
             Return Str.Contains(key)
@@ -482,13 +482,13 @@ Public Class FrmBrowser
         Try
             LoginTagResponse = Await CefBrowser.EvaluateScriptAsync("document.getElementsByClassName('" & LoginTag & "').length")
             If Val(LoginTagResponse.Result) > 0 Then
-                IsWhatsAppLogginIn = True
+                IsWhatsAppLoggedIn = True
             Else
 
-                IsWhatsAppLogginIn = False
+                IsWhatsAppLoggedIn = False
             End If
         Catch ex As Exception
-            IsWhatsAppLogginIn = False
+            IsWhatsAppLoggedIn = False
         End Try
         Dim IsLoggedInResponse As CefSharp.JavascriptResponse
         Try
