@@ -201,8 +201,7 @@ Public Class FrmBrowser
             Dim ResultString As String = ConvertClass.ConvertFileToBase64(FileName)
             Dim Path() As String = Split(FileName, "\")
             Caption = Caption.Replace(vbCrLf, vbLf)
-            Dim i As String = Path(UBound(Path))
-            CefBrowser.ExecuteScriptAsync("WAPI.sendImage(" & JsString(ResultString) & "," & JsString(WhatsAppAccount) & "," & JsString(i) & "," & JsString(Caption) & ")")
+            CefBrowser.ExecuteScriptAsync("WAPI.sendImage(" & JsString(ResultString) & "," & JsString(WhatsAppAccount) & "," & JsString(Path(UBound(Path))) & "," & JsString(Caption) & ")")
         Catch ex As Exception
 
         End Try
@@ -232,7 +231,7 @@ Public Class FrmBrowser
                 If IsReceivedKeyExist(itm.lastReceivedKey._serialized) = False Then
                     AddMessageKey(itm.lastReceivedKey._serialized)
                     Try
-                        Dim MessageTask = CefBrowser.EvaluateScriptAsync("WAPI.getMessageById(" & JsString(CStr(itm.lastReceivedKey._serialized)) & ")")
+                        Dim MessageTask = CefBrowser.EvaluateScriptAsync("WAPI.getMessageById(" & JsString(itm.lastReceivedKey._serialized) & ")")
                         MessageTask.Wait()
                         If MessageTask.Result.Result.chat.contact.id.server = "c.us" Then
                             If MessageTask.Result.Result.self = "in" Then
@@ -459,8 +458,7 @@ Public Class FrmBrowser
     End Function
     Function IsReceivedKeyExist(key As String) As Boolean
         If File.Exists(ClsSpecialDirectories.Getdata() & "messageskeys.key") Then
-            Dim Str As String = File.ReadAllText(ClsSpecialDirectories.Getdata() & "messageskeys.key")
-            Return Str.Contains(key)
+            Return File.ReadAllText(ClsSpecialDirectories.Getdata() & "messageskeys.key").Contains(key)
         Else
             Return False
         End If
@@ -502,9 +500,8 @@ Public Class FrmBrowser
 
     Public Async Function SendMessageAsync(Message As String, Destination As String) As Task(Of String)
         Try
-            Dim task = Await CefBrowser.EvaluateScriptAsync("var a; WAPI.sendMessage(" & JsString(Destination & "@c.us") & "," & JsString(Message) & ",a);")
-            Dim ACK As String = task.Result.ToString
-            Return ACK
+            Dim Response = Await CefBrowser.EvaluateScriptAsync("var a; WAPI.sendMessage(" & JsString(Destination & "@c.us") & "," & JsString(Message) & ",a);")
+            Return Response.Result.ToString
         Catch ex As Exception
             MsgBox(ex.Message)
             Return ""
